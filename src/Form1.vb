@@ -11,11 +11,11 @@ Public Class Form1
     Private Sub Form1_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         GetInit()
         If Not String.IsNullOrWhiteSpace(updatePath) Then
-            Dim downloadUrl As String = "https://downloads.example/download/inventory.exe"
+            Dim downloadUrl As String = My.Settings.UpdateServer & "inventory.exe"
             If tipeupdate.ToLower = "inventory" Or tipeupdate.ToLower = "" Then
-                downloadUrl = "https://downloads.example/download/inventory.exe"
+                downloadUrl = My.Settings.UpdateServer & "inventory.exe"
             Else
-                downloadUrl = "https://downloads.example/download/" & tipeupdate & "/inventory.exe"
+                downloadUrl = My.Settings.UpdateServer & tipeupdate & "/inventory.exe"
             End If
 
             filename = My.Computer.FileSystem.GetName(downloadUrl)
@@ -56,21 +56,21 @@ Public Class Form1
     End Sub
     Public Sub GetInit()
 
-        If Not IO.Directory.Exists(driveLetter & ":\") Then
+        If Not IO.Directory.Exists(IO.Path.GetFullPath(driveLetter & ":\")) Then
             driveLetter = "C"
         End If
-        If checkPermission(driveLetter & ":\") = False Then
+        If checkPermission(IO.Path.GetFullPath(driveLetter & ":\")) = False Then
             driveLetter = "C"
         End If
 
-        Dim myPath As String = driveLetter & ":\norritec\path.txt"
+        Dim myPath As String = IO.Path.GetFullPath(driveLetter & ":\norritec\path.txt")
         checkFile(myPath)
         Dim reader1 As New StreamReader(myPath)
         Dim path As String = reader1.ReadToEnd()
         reader1.Close()
         updatePath = path
 
-        Dim myPathtype As String = driveLetter & ":\norritec\inventorytype.txt"
+        Dim myPathtype As String = IO.Path.GetFullPath(driveLetter & ":\norritec\inventorytype.txt")
         checkFile(myPathtype)
         Dim reader2 As New StreamReader(myPathtype)
         Dim type As String = reader2.ReadToEnd()
@@ -99,8 +99,8 @@ Public Class Form1
     Private Sub Form1_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         If isComplete = False Then
             If My.Computer.FileSystem.FileExists(updatePath & "\" & filename & "1") Then
+                System.IO.File.Delete(updatePath & "\" & filename)
                 My.Computer.FileSystem.RenameFile(updatePath & "\" & filename & "1", filename)
-                System.IO.File.Delete(updatePath & "\" & filename & "1")
             End If
         End If
     End Sub
