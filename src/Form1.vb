@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Security.Permissions
 
 Public Class Form1
     Dim isComplete As Boolean = False
@@ -45,12 +44,21 @@ Public Class Form1
     End Sub
     Private Sub downloader_DownloadProgressChanged(ByVal sender As Object, ByVal e As System.Net.DownloadProgressChangedEventArgs) Handles downloader.DownloadProgressChanged
         pbDownload.Value = e.ProgressPercentage
-        If e.ProgressPercentage = 100 Then
+    End Sub
+    Private Sub downloader_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs) Handles downloader.DownloadFileCompleted
+        If e.Error Is Nothing Then
             isComplete = True
             System.IO.File.Delete(updatePath & "\" & filename & "1")
             MsgBox("Download Success,Please Relaunch Software", vbInformation)
 
             Process.GetCurrentProcess.Kill()
+            Application.Exit()
+        Else
+            If My.Computer.FileSystem.FileExists(updatePath & "\" & filename & "1") Then
+                System.IO.File.Delete(updatePath & "\" & filename)
+                My.Computer.FileSystem.RenameFile(updatePath & "\" & filename & "1", filename)
+            End If
+            If Not e.Cancelled Then MsgBox(e.Error.Message)
             Application.Exit()
         End If
     End Sub
@@ -68,24 +76,26 @@ Public Class Form1
         Dim reader1 As New StreamReader(myPath)
         Dim path As String = reader1.ReadToEnd()
         reader1.Close()
-        updatePath = path
+        updatePath = path.Trim()
 
         Dim myPathtype As String = IO.Path.GetFullPath(driveLetter & ":\norritec\inventorytype.txt")
         checkFile(myPathtype)
         Dim reader2 As New StreamReader(myPathtype)
         Dim type As String = reader2.ReadToEnd()
         reader2.Close()
-        tipeupdate = type
+        tipeupdate = type.Trim()
 
     End Sub
     Sub checkFile(filename As String)
         Try
             If File.Exists(filename) Then
             Else
+                Directory.CreateDirectory(Path.GetDirectoryName(filename))
                 File.Create(filename).Dispose()
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message)
+            Process.GetCurrentProcess.Kill()
         End Try
 
 
@@ -93,12 +103,19 @@ Public Class Form1
     Function checkPermission(ByVal fileName As String) As Boolean
 
 
-        Dim testPermission As FileIOPermission = New FileIOPermission(FileIOPermissionAccess.Write, fileName)
-        Return System.Security.SecurityManager.IsGranted(testPermission)
+        Try
+            File.Create(Path.Combine(fileName, Path.GetRandomFileName()), 1, FileOptions.DeleteOnClose).Dispose()
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
     End Function
     Private Sub Form1_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         If isComplete = False Then
-            If My.Computer.FileSystem.FileExists(updatePath & "\" & filename & "1") Then
+            If downloader IsNot Nothing AndAlso downloader.IsBusy Then
+                downloader.CancelAsync()
+                e.Cancel = True
+            ElseIf My.Computer.FileSystem.FileExists(updatePath & "\" & filename & "1") Then
                 System.IO.File.Delete(updatePath & "\" & filename)
                 My.Computer.FileSystem.RenameFile(updatePath & "\" & filename & "1", filename)
             End If

@@ -12,14 +12,18 @@ Public Class UpdateTests
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
     End Function
 
-    ' Writes the settings files (none when updatePath is Nothing), sets the program's server, runs it until done
-    ' holds (30 s at most) and a second more; returns its working folder.
+    ' Writes the settings files as typed, with a line break (none when updatePath is Nothing), sets the program's server,
+    ' runs it until done holds (30 s at most) and a second more; returns its working folder. Without settings, drive D:
+    ' is writable and has no norritec folder; else D: is /sys, which can't be written, so C: is read.
     Private Shared Function Run(server As String, updatePath As String, type As String, done As Func(Of String, Boolean)) As String
         Dim work = NewFolder()
         Dim settings = Directory.CreateDirectory(Path.Combine(work, "C:", "norritec")).FullName
         If updatePath IsNot Nothing Then
-            File.WriteAllText(Path.Combine(settings, "path.txt"), updatePath)
-            File.WriteAllText(Path.Combine(settings, "inventorytype.txt"), type)
+            File.WriteAllText(Path.Combine(settings, "path.txt"), updatePath & vbCrLf)
+            File.WriteAllText(Path.Combine(settings, "inventorytype.txt"), type & vbCrLf)
+            Process.Start("ln", "-s /sys """ & Path.Combine(work, "D:") & """").WaitForExit()
+        Else
+            Directory.CreateDirectory(Path.Combine(work, "D:"))
         End If
         File.WriteAllText(program & ".config", Regex.Replace(File.ReadAllText(program & ".config"), "<value>.*</value>", "<value>" & server & "</value>"))
         Using running = Process.Start(New ProcessStartInfo("mono", """" & program & """") With {.WorkingDirectory = work, .UseShellExecute = False})
@@ -47,9 +51,9 @@ Public Class UpdateTests
         Dim listener As New TcpListener(IPAddress.Loopback, 0)
         listener.Start()
         Dim work = Run("http://127.0.0.1:" & CType(listener.LocalEndpoint, IPEndPoint).Port & "/", Nothing, Nothing,
-                       Function(folder) File.Exists(Path.Combine(folder, "C:", "norritec", "inventorytype.txt")))
-        Assert.Equal("", File.ReadAllText(Path.Combine(work, "C:", "norritec", "path.txt")))
-        Assert.Equal("", File.ReadAllText(Path.Combine(work, "C:", "norritec", "inventorytype.txt")))
+                       Function(folder) File.Exists(Path.Combine(folder, "D:", "norritec", "inventorytype.txt")))
+        Assert.Equal("", File.ReadAllText(Path.Combine(work, "D:", "norritec", "path.txt")))
+        Assert.Equal("", File.ReadAllText(Path.Combine(work, "D:", "norritec", "inventorytype.txt")))
         Assert.False(listener.Pending())
         listener.Stop()
     End Sub
@@ -68,6 +72,7 @@ Public Class UpdateTests
                 Assert.Equal("new", File.ReadAllText(Path.Combine(app, "inventory.exe")))
                 Assert.False(File.Exists(Path.Combine(app, "inventory.exe1")))
                 Assert.Equal("beta", File.ReadAllText(Path.Combine(Update(url, "beta"), "inventory.exe")))
+                Assert.Equal("old", File.ReadAllText(Path.Combine(Update(url, "missing"), "inventory.exe")))
             Finally
                 server.Kill()
             End Try
@@ -93,6 +98,9 @@ Public Class UpdateTests
             form.Show()
             Assert.True(File.Exists(Path.Combine(app, "inventory.exe1")))
             form.Close()
+            Do While form.Visible
+                Windows.Forms.Application.DoEvents()
+            Loop
         End Using
         neverAnswers.Stop()
         Assert.Equal("old", File.ReadAllText(Path.Combine(app, "inventory.exe")))
