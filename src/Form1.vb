@@ -18,8 +18,6 @@ Public Class Form1
             End If
 
             filename = My.Computer.FileSystem.GetName(downloadUrl)
-            Dim appPath = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
-            Dim desktopFilePath As String = appPath & "\" & filename
 
             Try
                 If My.Computer.FileSystem.FileExists(updatePath & "\" & filename) Then
