@@ -6,15 +6,15 @@ Public Class Form1
     Dim driveLetter As String = "D"
     Public WithEvents downloader As Net.WebClient
     Dim filename As String = ""
-    Dim tipeupdate As String = ""
+    Dim updateType As String = ""
     Private Sub Form1_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         GetInit()
         If Not String.IsNullOrWhiteSpace(updatePath) Then
             Dim downloadUrl As String = My.Settings.UpdateServer & "inventory.exe"
-            If tipeupdate.ToLower = "inventory" Or tipeupdate.ToLower = "" Then
+            If updateType.ToLower = "inventory" Or updateType.ToLower = "" Then
                 downloadUrl = My.Settings.UpdateServer & "inventory.exe"
             Else
-                downloadUrl = My.Settings.UpdateServer & tipeupdate & "/inventory.exe"
+                downloadUrl = My.Settings.UpdateServer & updateType & "/inventory.exe"
             End If
 
             filename = My.Computer.FileSystem.GetName(downloadUrl)
@@ -81,7 +81,7 @@ Public Class Form1
         Dim reader2 As New StreamReader(myPathtype)
         Dim type As String = reader2.ReadToEnd()
         reader2.Close()
-        tipeupdate = type.Trim()
+        updateType = type.Trim()
 
     End Sub
     Sub checkFile(filename As String)
