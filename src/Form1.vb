@@ -98,11 +98,11 @@ Public Class Form1
 
 
     End Sub
-    Function checkPermission(ByVal fileName As String) As Boolean
+    Function checkPermission(ByVal folder As String) As Boolean
 
 
         Try
-            File.Create(Path.Combine(fileName, Path.GetRandomFileName()), 1, FileOptions.DeleteOnClose).Dispose()
+            File.Create(Path.Combine(folder, Path.GetRandomFileName()), 1, FileOptions.DeleteOnClose).Dispose()
             Return True
         Catch ex As Exception
             Return False
